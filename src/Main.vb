@@ -177,7 +177,7 @@ Download_Retry:
         End If
 
         Try
-            If My.Computer.Network.Ping("8.8.8.8", 3000) Then
+            If My.Computer.Network.Ping(If(Environment.GetEnvironmentVariable("VALBETIA_PING_HOST"), "8.8.8.8"), 3000) Then
                 IsINConnected_Last_OK = DateTime.Now
                 Return True
             End If
