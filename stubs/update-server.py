@@ -1,8 +1,8 @@
 #!/usr/bin/env python3
-"""Stand-in for LantaFen's update server (www.update-server.example), which these machines can't reach.
-Serves FOLDER over HTTP on 127.0.0.1:PORT (GET and HEAD, with Last-Modified), also to requests that reach
-it as a proxy (GET http://www.update-server.example/update/update.txt), so the program finds it through
-http_proxy=http://127.0.0.1:PORT.  Usage: update-server.py FOLDER PORT"""
+"""Stand-in für den Update-Server von LantaFen (www.update-server.example), den diese Rechner nicht erreichen.
+Liefert ORDNER über HTTP auf 127.0.0.1:PORT aus (GET und HEAD, mit Last-Modified), auch an Anfragen, die ihn als Proxy
+erreichen (GET http://www.update-server.example/update/update.txt): das Programm findet ihn über
+http_proxy=http://127.0.0.1:PORT.  Aufruf: update-server.py ORDNER PORT"""
 import functools, http.server, sys, urllib.parse
 
 
