@@ -1,5 +1,3 @@
-Imports System.Text
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 'Was die Tests brauchen, gestartet mit stubs/run wie im README: den Ordner, den der Update-Server-Stand-in dort
@@ -11,7 +9,7 @@ Friend Module Umgebung
     Friend ReadOnly Home As String = Path.Combine(Temp, "Valbetia_Testhome")
     Friend ReadOnly StatusFile As String = Path.Combine(Temp, "Valbetia_Next_UCheck.txt")
     Friend ReadOnly LogFile As String = Path.Combine(Temp, "Valbetia_Update_Log.txt")
-    Private ReadOnly Latin1 As Encoding = Encoding.GetEncoding("ISO-8859-1")
+    Private ReadOnly Latin1 As Text.Encoding = Text.Encoding.GetEncoding("ISO-8859-1")
 
     Sub New()
         Environment.SetEnvironmentVariable("HOME", Home)
