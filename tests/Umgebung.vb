@@ -45,18 +45,16 @@ Friend Module Umgebung
         Return f
     End Function
 
-    'Beantwortet die nächsten modalen Dialoge der Reihe nach mit dem Knopf dieser Beschriftung; gibt ihre Titel zurück
-    Friend Function Answer(ParamArray buttons() As String) As List(Of String)
+    'Beantwortet den nächsten modalen Dialog mit dem Knopf dieser Beschriftung; gibt seinen Titel zurück
+    Friend Function Answer(button As String) As List(Of String)
         Dim titles As New List(Of String)
-        Dim pending As New Queue(Of String)(buttons)
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms
-                                   Dim b = If(f.Modal AndAlso f.Visible, FindButton(f, pending.Peek()), Nothing)
+                                   Dim b = If(f.Modal AndAlso f.Visible, FindButton(f, button), Nothing)
                                    If b Is Nothing Then Continue For
                                    titles.Add(f.Text)
-                                   pending.Dequeue()
-                                   If pending.Count = 0 Then t.Stop()
+                                   t.Stop()
                                    b.PerformClick()
                                    Exit For
                                Next
