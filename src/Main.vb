@@ -109,9 +109,9 @@ Download_Retry:
 
         If File.Exists(LocalDir & "\" & InfoFile) Then
             Call parseInfoFile(LocalDir & "\" & InfoFile)
+            local_version = VERSION
         End If
 
-        local_version = VERSION
         Return local_version
     End Function
 
@@ -245,6 +245,7 @@ Download_Retry:
                 If item_temp(0) = Nothing Then Exit Do
                 key = UCase(Trim(item_temp(0)))
                 val = Trim(item_temp(1))
+                If key.StartsWith("FILE_") AndAlso Array.IndexOf(val.Replace("\", "/").Split("/"), "..") >= 0 Then Continue Do 'Datei läge außerhalb des Download-Ordners bzw. der Karte
 
                 If key = "VERSION" Then
                     VERSION = val
@@ -304,12 +305,16 @@ Download_Retry:
                 If File.Exists(f_pending_DL) Then File.Delete(f_pending_DL)
                 IsINConnected_Last_OK = DateTime.Now
 
-                Dim Client = New HttpClient()
-                Dim FileRequest = New HttpRequestMessage(HttpMethod.Head, f_remote)
-                Dim HeadResult = Client.SendAsync(FileRequest).Result
-                Dim Last_Mod As DateTimeOffset = HeadResult.Content.Headers.LastModified.Value
+                Try                                                             'ohne Datum vom Server bleibt der fertige Download erhalten
+                    Using Client = New HttpClient()
+                        Dim FileRequest = New HttpRequestMessage(HttpMethod.Head, f_remote)
+                        Dim HeadResult = Client.SendAsync(FileRequest).Result
+                        Dim Last_Mod As DateTimeOffset = HeadResult.Content.Headers.LastModified.Value
 
-                File.SetLastWriteTimeUtc(f_local, Last_Mod.DateTime)
+                        File.SetLastWriteTimeUtc(f_local, Last_Mod.DateTime)
+                    End Using
+                Catch
+                End Try
 
             Catch
                 If File.Exists(f_local) Then File.Delete(f_local)
@@ -415,12 +420,12 @@ Download_Retry:
         Loop
 
 Fertig:
-        If update Or Local_Version >= Remote_Version Then
+        If (update Or Local_Version >= Remote_Version) AndAlso File.Exists(LocalDir & "\" & InfoFile) Then
             Dim fil = New FileInfo(LocalDir & "\" & InfoFile)
             fil.LastWriteTime = DateTime.Now                                     'Letzte Update-Ausführung festhalten
         End If
 
-        ready = ((countDownloadFiles() = (FILELIST_POINT.Count + FILELIST_MEDIA.Count)) And (Local_Version >= Remote_Version))
+        ready = ((countDownloadFiles() = (FILELIST_POINT.Count + FILELIST_MEDIA.Count)) And (Local_Version >= Remote_Version) And Local_Version > "")
         Install.Enabled = ready
         If ready Then
             If anz_erfolgreich_DL = 0 Then
@@ -549,7 +554,7 @@ Fertig:
                 If (is_media) And File.Exists(fname_local) Then
                     Dim fil_x As New FileInfo(fname_local)
                     Dim fil_y As New FileInfo(LocalDir & "\" & fname)
-                    If Math.Abs((fil_x.LastWriteTime - fil_y.LastWriteTime).Seconds) < 10 And fil_x.Length = fil_y.Length Then
+                    If Math.Abs((fil_x.LastWriteTime - fil_y.LastWriteTime).TotalSeconds) < 10 And fil_x.Length = fil_y.Length Then
                         addMsg(" - bereits vorhanden" & vbCrLf)
                         Continue For
                     End If
@@ -586,7 +591,7 @@ Fertig:
         Dim update_status_text As String = TempDir & "\Valbetia_Next_UCheck.txt"        'Statusdatei: Erinnerung für den heutigen Tag unterdrücken
         If Environment.GetCommandLineArgs().GetUpperBound(0) > 0 AndAlso Environment.GetCommandLineArgs()(1).ToUpper = "/UCHECK" Then
             If File.Exists(update_status_text) Then
-                If DateTime.Now.Day <> File.GetLastWriteTime(update_status_text).Day Then
+                If DateTime.Now.Date <> File.GetLastWriteTime(update_status_text).Date Then
                     File.Delete(update_status_text)
                 Else
                     Me.Close()

@@ -43,6 +43,29 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
+    Sub AFileNameLeavingTheDownloadFolderIsNotFetched()
+        Dim outside = Path.Combine(Temp, "Valbetia_ausserhalb.txt")
+        File.Delete(outside)
+        WriteUpdate(ServerDir, "4.2.1", "PALM/fragen.pdb", "../Valbetia_ausserhalb.txt")
+        Using f = ShowMain()
+            Answer("Herunterladen")
+            f.Check.PerformClick()
+            Assert.Contains("Dateien von v4.2.1 wurden vollständig heruntergeladen - OK", f.Msg.Text)
+            Assert.False(File.Exists(outside))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub WithoutUpdateInfoOnTheServerNothingIsReady()
+        Using f = ShowMain()
+            Answer("OK")
+            f.Check.PerformClick()
+            Assert.Contains("Es steht momentan kein neues Update zum Download zur Verfügung", f.Msg.Text)
+            Assert.False(f.Install.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
     Sub CancellingTheUpdateDialogDownloadsNothing()
         WriteUpdate(ServerDir, "4.2.1", "PALM/fragen.pdb")
         Using f = ShowMain()
@@ -92,6 +115,10 @@ Public Class DownloadTests
 
     <Fact>
     Sub BackgroundCheckAsksForANewerUpdateOncePerDay()
+        WriteUpdate(ServerDir, "4.2.1", "PALM/fragen.pdb")
+        Assert.True(BackgroundCheck())
+        File.Delete(StatusFile)
+
         WriteUpdate(LocalDir, "4.2.1", "PALM/fragen.pdb")
         WriteUpdate(ServerDir, "4.2.1", "PALM/fragen.pdb")
         Assert.False(BackgroundCheck())
