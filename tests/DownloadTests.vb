@@ -9,13 +9,16 @@ Public Class DownloadTests
 
     <Fact>
     Sub DownloadFetchesEveryFileAndANewerVersionReplacesTheOlder()
-        WriteUpdate(ServerDir, "4.2.0", "PALM/fragen.pdb", "MEDIA/1/alt.xml")
+        Dim outside = Path.Combine(Temp, "Valbetia_ausserhalb.txt")
+        File.Delete(outside)
+        WriteUpdate(ServerDir, "4.2.0", "PALM/fragen.pdb", "MEDIA/1/alt.xml", "../Valbetia_ausserhalb.txt")
         Using f = ShowMain()
             Answer("Herunterladen")
             f.Check.PerformClick()
             Assert.Contains("Dateien von v4.2.0 wurden vollständig heruntergeladen - OK", f.Msg.Text)
             Assert.True(f.Install.Enabled)
             Assert.True(File.Exists(Local("MEDIA/1/alt.xml")))
+            Assert.False(File.Exists(outside))
             Dim served = File.GetLastWriteTimeUtc(Path.Combine(ServerDir, "PALM/fragen.pdb"))
             Assert.Equal(served.AddTicks(-served.Ticks Mod TimeSpan.TicksPerSecond), File.GetLastWriteTimeUtc(Local("PALM/fragen.pdb")))
 
@@ -39,19 +42,6 @@ Public Class DownloadTests
             f.Check.PerformClick()
             Assert.Contains("Dateien von v4.2.1 sind unvollständig - FEHLER!", f.Msg.Text)
             Assert.False(f.Install.Enabled)
-        End Using
-    End Sub
-
-    <Fact>
-    Sub AFileNameLeavingTheDownloadFolderIsNotFetched()
-        Dim outside = Path.Combine(Temp, "Valbetia_ausserhalb.txt")
-        File.Delete(outside)
-        WriteUpdate(ServerDir, "4.2.1", "PALM/fragen.pdb", "../Valbetia_ausserhalb.txt")
-        Using f = ShowMain()
-            Answer("Herunterladen")
-            f.Check.PerformClick()
-            Assert.Contains("Dateien von v4.2.1 wurden vollständig heruntergeladen - OK", f.Msg.Text)
-            Assert.False(File.Exists(outside))
         End Using
     End Sub
 
