@@ -342,16 +342,16 @@ Download_Retry:
         Install.Enabled = ready
 
         If Remote_Version > "" Then
-            DoNotRemove.Version.Text = Remote_Version
-            DoNotRemove.Valid.Text = VALID_FROM & " - " & VALID_TILL
-            DoNotRemove.Info.Text = DESCRIPTION
-            DoNotRemove.DL_Button.Enabled = Not ready
-            DoNotRemove.DL_Button.Visible = Not ready
-            DoNotRemove.DL_Label.Enabled = ready
-            DoNotRemove.DL_Label.Visible = ready
-            DoNotRemove.SetDesktopLocation(Location.X + 150, Location.Y + 250)
+            UpdateInfo.Version.Text = Remote_Version
+            UpdateInfo.Valid.Text = VALID_FROM & " - " & VALID_TILL
+            UpdateInfo.Info.Text = DESCRIPTION
+            UpdateInfo.DL_Button.Enabled = Not ready
+            UpdateInfo.DL_Button.Visible = Not ready
+            UpdateInfo.DL_Label.Enabled = ready
+            UpdateInfo.DL_Label.Visible = ready
+            UpdateInfo.SetDesktopLocation(Location.X + 150, Location.Y + 250)
 
-            update = (DoNotRemove.ShowDialog() = DialogResult.OK)
+            update = (UpdateInfo.ShowDialog() = DialogResult.OK)
             If Not update Then GoTo Fertig
 
             addMsg("Aktuelle Download-Version ist v" & Remote_Version & ", gültig für Theorie-Prüfungen vom " & vbCrLf & VALID_FROM & " bis " & VALID_TILL & "." & vbCrLf & vbCrLf)

@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
-Partial Class DoNotRemove
+Partial Class UpdateInfo
     Inherits System.Windows.Forms.Form
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
@@ -140,7 +140,7 @@ Partial Class DoNotRemove
         Me.Panel1.Size = New System.Drawing.Size(532, 34)
         Me.Panel1.TabIndex = 8
         '
-        'DoNotRemove
+        'UpdateInfo
         '
         Me.AcceptButton = Me.DL_Button
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6!, 13!)

@@ -1,4 +1,4 @@
-Public Class DoNotRemove
+Public Class UpdateInfo
     ''' <summary>
     ''' Enter also lands here, because DL_Button is the form's AcceptButton.
     ''' </summary>
