@@ -627,7 +627,7 @@ Fertig:
         End If
 
         If Debugger.IsAttached = False Then Call relocateAndRelaunch()
-        AppVersion.Text = Microsoft.VisualBasic.Left(Application.ProductVersion.ToString, 3)
+        AppVersion.Text = Microsoft.VisualBasic.Left(Application.ProductVersion, 3)
 
         Dim LV As String
         Dim wartung_faellig As Boolean = False                              'Mehr als 7 tage her, letztes Update gecheckt?
@@ -661,9 +661,7 @@ Fertig:
     End Sub
 
     Private Sub AlleDownloadsLöschenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AlleDownloadsLöschenToolStripMenuItem.Click
-        Const answer = MsgBoxResult.Yes
-
-        If MsgBox("Sollen alle heruntergeladenen Dateien gelöscht werden ?", MsgBoxStyle.YesNo, "Löschung bestätigen") <> answer Then
+        If MsgBox("Sollen alle heruntergeladenen Dateien gelöscht werden ?", MsgBoxStyle.YesNo, "Löschung bestätigen") <> MsgBoxResult.Yes Then
             Exit Sub
         End If
 
