@@ -483,12 +483,12 @@ Fertig:
         End If
 
         'Alte Update-Dateien von der Karte entfernen
-        Dim x As Integer = CInt(Replace(Replace(Local_Version, "v", ""), ".", ""))   'z.B. "1.8.1.1" => 1811
+        Dim local_version_nr As Integer = CInt(Replace(Replace(Local_Version, "v", ""), ".", ""))   'z.B. "1.8.1.1" => 1811
         Dim update_file As String() = Directory.GetFiles(objDriveInfo.RootDirectory.Name,
                                         "update_*")
         For i As Integer = 0 To update_file.Length - 1
             Try
-                If CInt(Microsoft.VisualBasic.Right(update_file(i), 3)) <= x Then
+                If CInt(Microsoft.VisualBasic.Right(update_file(i), 3)) <= local_version_nr Then
                     addMsg("Lösche alte Update-Datei " & System.IO.Path.GetFileName(update_file(i)) & vbCrLf)
                     System.IO.File.Delete(update_file(i))
                 End If
@@ -586,7 +586,7 @@ Fertig:
     End Sub
 
     Private Sub Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim push_new As Boolean = True                                     'Programm nach der Hintergrundprüfung beenden
+        Dim exit_after_check As Boolean = True                             'Programm nach der Hintergrundprüfung beenden
 
         Dim update_status_text As String = TempDir & "\Valbetia_Next_UCheck.txt"        'Statusdatei: Erinnerung für den heutigen Tag unterdrücken
         If Environment.GetCommandLineArgs().GetUpperBound(0) > 0 AndAlso Environment.GetCommandLineArgs()(1).ToUpper = "/UCHECK" Then
@@ -612,14 +612,14 @@ Fertig:
                                 MsgBoxStyle.OkCancel,
                                 "Benachrichtigung vom VALBETIA-UpdateManager") = MsgBoxResult.Cancel Then
                     My.Computer.FileSystem.WriteAllText(update_status_text, "1", False)
-                    push_new = True
+                    exit_after_check = True
                 Else
-                    push_new = False
+                    exit_after_check = False
                 End If
             End If
 
 
-            If push_new Then
+            If exit_after_check Then
                 Me.Close()
                 Application.Exit()
                 Exit Sub
